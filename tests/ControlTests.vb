@@ -95,8 +95,15 @@ Public Class ControlTests
 
     <Fact>
     Public Sub CustomDateTextWritesStylesAndScripts()
-        Dim html = Render(New custom_date_text.customDateText With {.ImeMode = custom_date_text.customDateText.CustomImeModeList.inactive})
+        Dim dateBox As New custom_date_text.customDateText With {.ImeMode = custom_date_text.customDateText.CustomImeModeList.inactive}
+        Dim initRaised = False
+        AddHandler dateBox.Init, Sub() initRaised = True
+        Dim html = Render(dateBox)
+        Assert.True(initRaised)
         Assert.Contains("ime-mode:inactive;text-align:left;", html)
+        ' A designer writes Aligen into markup only when it differs from the DefaultValue.
+        dateBox.Aligen = custom_date_text.customDateText.CustomAlignList.right
+        Assert.True(ComponentModel.TypeDescriptor.GetProperties(dateBox)("Aligen").ShouldSerializeValue(dateBox))
         Assert.Contains("this.select()", Attribute(html, "onFocus"))
         Assert.Contains("charAt(i)", Attribute(html, "onBlur"))
         Assert.Contains("event.keyCode", Attribute(html, "onkeyPress"))

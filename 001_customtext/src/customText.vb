@@ -30,7 +30,7 @@ Public Class customText
 	End Sub
 
 	'/* ime-modeのプロパティ */
-	<Category("カスタム"), DefaultValue(GetType(CustomImeModeList), "disabled"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
+	<Category("カスタム"), DefaultValue(GetType(CustomImeModeList), "disabled"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
 	Public Property ImeMode() As CustomImeModeList
 		Get
 			Return Me._imeMode
@@ -41,7 +41,7 @@ Public Class customText
 	End Property
 
 	'/* text-alignのプロパティ */
-	<Category("カスタム"), DefaultValue(GetType(CustomAlignList), "left"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
+	<Category("カスタム"), DefaultValue(GetType(CustomAlignList), "left"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
 	Public Property Aligen() As CustomAlignList
 		Get
 			Return Me._align
@@ -53,6 +53,7 @@ Public Class customText
 
 	' Methods
 	Protected Overrides Sub OnInit(ByVal e As EventArgs)
+		MyBase.OnInit(e)
 		' The enum value serves as the list index, so each list must keep its enum's order; an
 		' undefined value cast to the enum throws ArgumentOutOfRangeException.
 		MyBase.Style("ime-mode") = CStr(Me._imeModeList(CInt(Me._imeMode)))

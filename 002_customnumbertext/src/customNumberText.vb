@@ -24,7 +24,7 @@ Public Class customNumberText
 	End Enum
 
 	<DefaultValue(GetType(CustomImeModeList), "disabled"), _
-	Category("カスタム"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
+	Category("カスタム"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
 	Public Property ImeMode() As CustomImeModeList
 		Get
 			Return _imeMode
@@ -48,7 +48,7 @@ Public Class customNumberText
 	End Enum
 
 	<DefaultValue(GetType(CustomAlignList), "right"), _
-	Category("カスタム"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
+	Category("カスタム"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
 	Public Property Aligen() As CustomAlignList
 		Get
 			Return _align
@@ -116,6 +116,7 @@ Public Class customNumberText
 	''' style["ime-mode"]にCustomImeModeList型でImeModeを設定する。
 	''' </remarks>
 	Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+		MyBase.OnInit(e)
 		' This runs only at init, so ImeMode or Aligen values set later in the page lifecycle
 		' never reach the style.
 		Style("ime-mode") = CType(_imeModeList(CInt(_imeMode)), String)

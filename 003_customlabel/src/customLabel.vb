@@ -22,7 +22,7 @@ Public Class customLabel
 	Private _alignList As ArrayList = New ArrayList(New String() {"left", "right", "center", "justify"})
 	Private _align As CustomAlignList = CustomAlignList.left
 
-	<Category("カスタム"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content), DefaultValue(GetType(CustomAlignList), "left")> _
+	<Category("カスタム"), DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), DefaultValue(GetType(CustomAlignList), "left")> _
 	Public Property Aligen() As CustomAlignList
 		Get
 			Return _align
@@ -33,6 +33,7 @@ Public Class customLabel
 	End Property
 
 	Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+		MyBase.OnInit(e)
 		' Runs at Init only, so later changes to Aligen are not applied here.
 		MyBase.Style("text-align") = _alignList(_align)
 	End Sub

@@ -42,7 +42,7 @@ Public Class customNumber2Text
         _alignList = New ArrayList(New String() {"left", "right", "center", "justify"})
     End Sub
 
-    <Category("カスタム"), DefaultValue(GetType(customNumber2Text.CustomImeModeList), "disabled"), System.ComponentModel.DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Content)> _
+    <Category("カスタム"), DefaultValue(GetType(customNumber2Text.CustomImeModeList), "disabled"), System.ComponentModel.DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Visible)> _
     Public Property ImeMode() As CustomImeModeList
         Get
             Return _imeMode
@@ -52,7 +52,7 @@ Public Class customNumber2Text
         End Set
     End Property
 
-    <Category("カスタム"), DefaultValue(GetType(customNumber2Text.CustomAlignList), "right"), System.ComponentModel.DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Content)> _
+    <Category("カスタム"), DefaultValue(GetType(customNumber2Text.CustomAlignList), "right"), System.ComponentModel.DesignerSerializationVisibilityAttribute(DesignerSerializationVisibility.Visible)> _
     Public Property Aligen() As CustomAlignList
         Get
             Return _align
@@ -90,6 +90,7 @@ Public Class customNumber2Text
     End Property
 
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+        MyBase.OnInit(e)
         ' The style is fixed here, so changing ImeMode or Aligen after Init does not reach the
         ' rendered style.
         MyBase.Style.Item("ime-mode") = CStr(_imeModeList(_imeMode))

@@ -121,6 +121,7 @@
     ''' rendered style.
     ''' </summary>
     Protected Overrides Sub OnInit(ByVal e As EventArgs)
+        MyBase.OnInit(e)
 
 
         'Set the initial value

@@ -76,7 +76,7 @@ Public Class customDateText
 
     <Category("カスタム"), _
     DesignerSerializationVisibility(DesignerSerializationVisibility.Visible), _
-    DefaultValue(GetType(CustomAlignList), "right")> _
+    DefaultValue(GetType(CustomAlignList), "left")> _
     Public Property Aligen() As CustomAlignList
         Get
             Return _align
@@ -117,6 +117,7 @@ Public Class customDateText
     End Property
 
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+        MyBase.OnInit(e)
         ' The enum value is used as an index into the list, so the list order must match the enum
         ' declaration order; for example, disabled is 2, which gives "disabled".
         MyBase.Style.Item("ime-mode") = CType(_imeModeList((_imeMode)), String)
