@@ -56,8 +56,8 @@ Public Class customText
 		MyBase.OnInit(e)
 		' The enum value serves as the list index, so each list must keep its enum's order; an
 		' undefined value cast to the enum throws ArgumentOutOfRangeException.
-		MyBase.Style("ime-mode") = CStr(Me._imeModeList(CInt(Me._imeMode)))
-		MyBase.Style("text-align") = CStr(Me._alignList(CInt(Me._align)))
+		MyBase.Style("ime-mode") = Me._imeModeList(Me._imeMode)
+		MyBase.Style("text-align") = Me._alignList(Me._align)
 	End Sub
 
 

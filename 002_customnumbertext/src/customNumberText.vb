@@ -119,8 +119,8 @@ Public Class customNumberText
 		MyBase.OnInit(e)
 		' This runs only at init, so ImeMode or Aligen values set later in the page lifecycle
 		' never reach the style.
-		Style("ime-mode") = CType(_imeModeList(CInt(_imeMode)), String)
-		Style("text-align") = CType(_alignList(CInt(_align)), String)
+		Style("ime-mode") = CType(_imeModeList(_imeMode), String)
+		Style("text-align") = CType(_alignList(_align), String)
 	End Sub
 
 	''' <summary>

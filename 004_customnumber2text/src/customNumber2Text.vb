@@ -93,8 +93,8 @@ Public Class customNumber2Text
         MyBase.OnInit(e)
         ' The style is fixed here, so changing ImeMode or Aligen after Init does not reach the
         ' rendered style.
-        MyBase.Style.Item("ime-mode") = CStr(_imeModeList(_imeMode))
-        MyBase.Style.Item("text-align") = CStr(_alignList(_align))
+        MyBase.Style.Item("ime-mode") = _imeModeList(_imeMode)
+        MyBase.Style.Item("text-align") = _alignList(_align)
     End Sub
     Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
         'クライアントサイドのスクリプト

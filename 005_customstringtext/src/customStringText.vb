@@ -125,8 +125,8 @@
 
 
         'Set the initial value
-        Style("ime-mode") = CStr(_imeModeList(_imeMode))
-        Style("text-align") = CStr(_alignList(_align))
+        Style("ime-mode") = _imeModeList(_imeMode)
+        Style("text-align") = _alignList(_align)
 
 
     End Sub

@@ -120,8 +120,8 @@ Public Class customDateText
         MyBase.OnInit(e)
         ' The enum value is used as an index into the list, so the list order must match the enum
         ' declaration order; for example, disabled is 2, which gives "disabled".
-        MyBase.Style.Item("ime-mode") = CType(_imeModeList((_imeMode)), String)
-        MyBase.Style.Item("text-align") = CType(_alignList((_align)), String)
+        MyBase.Style.Item("ime-mode") = _imeModeList(_imeMode)
+        MyBase.Style.Item("text-align") = _alignList(_align)
     End Sub
 
     Protected Overrides Sub AddAttributesToRender(ByVal writer As HtmlTextWriter)
